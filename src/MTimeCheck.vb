@@ -13,7 +13,7 @@ Module MTimeCheck
         SetLastError:=True,
         ExactSpelling:=True,
         EntryPoint:="sShowCountDownDialog")> _
-Private Function sShowCountDownDialog(<MarshalAs(UnmanagedType.VBByRefStr)> ByRef szProgramID As String,
+Friend Function sShowCountDownDialog(<MarshalAs(UnmanagedType.VBByRefStr)> ByRef szProgramID As String,
                                            <MarshalAs(UnmanagedType.VBByRefStr)> ByRef sMode As String) As Boolean
     End Function
 
