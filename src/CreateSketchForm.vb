@@ -275,7 +275,8 @@ Public Class CreateSketchForm
     saveflag = False
     Dim view As DataGridView = DirectCast(sender, DataGridView)
     '新しい行では検証を行わない
-    If e.RowIndex = view.NewRowIndex OrElse Not view.IsCurrentCellDirty Then Exit Sub
+    ' The editing control tells whether the text was changed; Mono's grid never reports a dirty cell.
+    If e.RowIndex = view.NewRowIndex OrElse view.EditingControl Is Nothing OrElse Not CType(view.EditingControl, IDataGridViewEditingControl).EditingControlValueChanged Then Exit Sub
     '数値の前の不要なゼロを除去する
     Dim test As String = e.FormattedValue.ToString.TrimStart("0")
     If e.FormattedValue.ToString = "" Then
@@ -313,7 +314,10 @@ Public Class CreateSketchForm
       End If
     End If
   End Sub
-  Private Sub DataGridView1_CellValidated(ByVal sender As System.Object, ByVal e As System.Windows.Forms.DataGridViewCellEventArgs) Handles DataGridView1.CellValidated
+  ''' <summary>
+  ''' Also runs when editing ends, since Mono's grid stores the typed value after CellValidated.
+  ''' </summary>
+  Private Sub DataGridView1_CellValidated(ByVal sender As System.Object, ByVal e As System.Windows.Forms.DataGridViewCellEventArgs) Handles DataGridView1.CellValidated, DataGridView1.CellEndEdit
     Dim view As DataGridView = DirectCast(sender, DataGridView)
     If view(e.ColumnIndex, e.RowIndex).Value IsNot Nothing Then
       Dim txt As String

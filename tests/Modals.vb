@@ -4,7 +4,8 @@ Imports System.Reflection
 ''' <summary>
 ''' Answers the modal message boxes and file dialogs that open while it is in use, from a timer
 ''' that ticks inside their modal loop: each message box gets the next DialogResult given (OK once
-''' they run out) and its text is kept; each file dialog gets the next path typed and confirmed.
+''' they run out) and its text is kept; each file dialog gets the next path typed and confirmed, or
+''' is cancelled once they run out.
 ''' </summary>
 Friend Class Modals
     Implements IDisposable
@@ -34,8 +35,12 @@ Friend Class Modals
                     form.DialogResult = If(answers.Count > 0, CType(answers.Dequeue(), DialogResult), DialogResult.OK)
                 Case "DialogForm"
                     Dim dialog As Object = Field(form, "owner")
-                    CType(Field(dialog, "fileNameComboBox"), ComboBox).Text = CStr(answers.Dequeue())
-                    CType(Field(dialog, "openSaveButton"), Button).PerformClick()
+                    If answers.Count = 0 Then
+                        CType(Field(dialog, "cancelButton"), Button).PerformClick()
+                    Else
+                        CType(Field(dialog, "fileNameComboBox"), ComboBox).Text = CStr(answers.Dequeue())
+                        CType(Field(dialog, "openSaveButton"), Button).PerformClick()
+                    End If
             End Select
         Next
     End Sub
