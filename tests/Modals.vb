@@ -4,8 +4,8 @@ Imports System.Reflection
 ''' <summary>
 ''' Answers the modal message boxes and file dialogs that open while it is in use, from a timer
 ''' that ticks inside their modal loop: each message box gets the next DialogResult given (OK once
-''' they run out) and its text is kept; each file dialog gets the next path typed and confirmed, or
-''' is cancelled once they run out.
+''' the next answer is no DialogResult) and its text is kept; each file dialog gets the next path
+''' typed and confirmed, or is cancelled when the next answer is no path.
 ''' </summary>
 Friend Class Modals
     Implements IDisposable
@@ -32,10 +32,10 @@ Friend Class Modals
             Select Case form.GetType().Name
                 Case "MessageBoxForm"
                     Messages.Add(CStr(Field(form, "msgbox_text")))
-                    form.DialogResult = If(answers.Count > 0, CType(answers.Dequeue(), DialogResult), DialogResult.OK)
+                    form.DialogResult = If(answers.Count > 0 AndAlso TypeOf answers.Peek() Is DialogResult, CType(answers.Dequeue(), DialogResult), DialogResult.OK)
                 Case "DialogForm"
                     Dim dialog As Object = Field(form, "owner")
-                    If answers.Count = 0 Then
+                    If answers.Count = 0 OrElse TypeOf answers.Peek() IsNot String Then
                         CType(Field(dialog, "cancelButton"), Button).PerformClick()
                     Else
                         CType(Field(dialog, "fileNameComboBox"), ComboBox).Text = CStr(answers.Dequeue())
