@@ -363,11 +363,11 @@ Public Class CreateSketchForm
       For rowindex As Short = 0 To DataGridView1.Rows.Count - 1
         If DataGridView1.Rows(rowindex).IsNewRow = True Then Continue For
         'CSV一括入力の後に、データを追加される場合があるため、null検索を入れる。
-        If IsNothing(DataGridView1(0, xlRow).Value) Or IsNothing(DataGridView1(1, xlRow).Value) Or IsNothing(DataGridView1(2, xlRow).Value) Then
+        If IsNothing(DataGridView1(0, rowindex).Value) Or IsNothing(DataGridView1(1, rowindex).Value) Or IsNothing(DataGridView1(2, rowindex).Value) Then
           nonedata = False
           Exit For
         End If
-        If DataGridView1(0, xlRow).Value.ToString <> "" Or DataGridView1(1, xlRow).Value.ToString <> "" Or DataGridView1(2, xlRow).Value.ToString <> "" Then
+        If DataGridView1(0, rowindex).Value.ToString <> "" Or DataGridView1(1, rowindex).Value.ToString <> "" Or DataGridView1(2, rowindex).Value.ToString <> "" Then
           nonedata = False
           Exit For
         End If
@@ -463,8 +463,6 @@ Public Class CreateSketchForm
   End Sub
 
   Private Sub Sketch()
-    Dim PrevX, PrevY As Integer
-
     Try
       ' The form stays hidden while the model is edited; Finally always shows it again.
       Me.Visible = False
@@ -527,8 +525,8 @@ Public Class CreateSketchForm
         End If
 
         If RadioButton2.Checked = False Then
-          If DataGridView1(XColumn, xlRow).Value = PrevX And _
-             DataGridView1(YColumn, xlRow).Value = PrevY Then
+          If DataGridView1(XColumn, xlRow).Value / 1000 = ForeX And _
+             DataGridView1(YColumn, xlRow).Value / 1000 = ForeY Then
             '重複している行が存在した際には次の行を見に行く
             xlRow += 1
             Continue For
@@ -538,9 +536,9 @@ Public Class CreateSketchForm
           End If
         Else
           ''3D 3座標の値がすべて重複している時
-          If DataGridView1(XColumn, xlRow).Value = PrevX And _
-             DataGridView1(YColumn, xlRow).Value = PrevY And _
-             DataGridView1(ZColumn, xlRow).Value = PrevX Then
+          If DataGridView1(XColumn, xlRow).Value / 1000 = ForeX And _
+             DataGridView1(YColumn, xlRow).Value / 1000 = ForeY And _
+             DataGridView1(ZColumn, xlRow).Value / 1000 = ForeZ Then
             '重複している行が存在した際には次の行を見に行く
             xlRow += 1
             Continue For
@@ -561,8 +559,6 @@ ChkEnd:
           Dim test As Integer = DataGridView1(0, xlRow).Value
           ForeZ = z(count)
         End If
-        PrevX = DataGridView1(0, xlRow).Value
-        PrevY = DataGridView1(1, xlRow).Value
         xlRow += 1
         count += 1
       Next

@@ -58,6 +58,7 @@ Public Class DialogTests
 
     <Theory>
     <InlineData("点", False)>
+    <InlineData("点", True)>
     <InlineData("直線", False)>
     <InlineData("直線", True)>
     <InlineData("スプライン", False)>
@@ -185,5 +186,24 @@ Public Class DialogTests
         Assert.Equal({"変更を保存しますか?"}, Click(form.Button2, DialogResult.No))
         Assert.True(form.IsDisposed)
         Assert.Empty(Directory.GetFiles(folder))
+    End Sub
+
+    <Theory>
+    <InlineData(False, "0,0,0", "10,0,0", "10,10,0")>
+    <InlineData(False, "1.4,5,0", "1,5,0")>
+    <InlineData(True, "1,2,3", "1,2,1")>
+    Public Sub PointsKeepEveryRowThatDiffersFromTheOneBefore(ByVal threeD As Boolean, ParamArray rows() As String)
+        Open(rows.Select(Function(r) r.Split(","c)).ToArray())
+        If threeD Then form.RadioButton2.Checked = True
+        Assert.Equal({Done}, Click(form.Button1))
+        Assert.Equal(rows.Reverse(), Mm(CType(part.Sketches.Single().GetSketchPoints2(), SketchPoint())))
+    End Sub
+
+    <Fact>
+    Public Sub ExportFindsDataPastAnEmptyFirstRow()
+        Open({"", "", ""}, {"1", "2", "3"})
+        Dim file As String = Path.Combine(folder, "out.csv")
+        Assert.Equal({"指定された出力先への出力が完了しました。"}, Click(form.Button4, file))
+        Assert.Equal({"x,y,z", ",,", "1,2,3"}, System.IO.File.ReadAllLines(file))
     End Sub
 End Class
