@@ -169,15 +169,16 @@ Public Class DialogTests
 
     <Fact>
     Public Sub ExportWritesTheGridThatImportsAgainUnchanged()
-        Open({"1", "2", "0"}, {"3", "4.5", "-6"})
+        ' An empty first row, as the CSV line ",," gives, does not hide the data below it.
+        Open({"", "", ""}, {"1", "2", "0"}, {"3", "4.5", "-6"})
         Dim file As String = Path.Combine(folder, "out.csv")
         Assert.Equal({"指定された出力先への出力が完了しました。"}, Click(form.Button4, file))
-        Assert.Equal({"x,y,z", "1,2,0", "3,4.5,-6"}, System.IO.File.ReadAllLines(file))
+        Assert.Equal({"x,y,z", ",,", "1,2,0", "3,4.5,-6"}, System.IO.File.ReadAllLines(file))
 
         form.DataGridView1.Rows.Clear()
         Assert.Equal({"対象データがないため、CSV出力処理を中止します。"}, Click(form.Button4))
         Click(form.Button3, file)
-        Assert.Equal({"1,2,0", "3,4.5,-6"}, Grid())
+        Assert.Equal({",,", "1,2,0", "3,4.5,-6"}, Grid())
     End Sub
 
     <Fact>
@@ -197,13 +198,5 @@ Public Class DialogTests
         If threeD Then form.RadioButton2.Checked = True
         Assert.Equal({Done}, Click(form.Button1))
         Assert.Equal(rows.Reverse(), Mm(CType(part.Sketches.Single().GetSketchPoints2(), SketchPoint())))
-    End Sub
-
-    <Fact>
-    Public Sub ExportFindsDataPastAnEmptyFirstRow()
-        Open({"", "", ""}, {"1", "2", "3"})
-        Dim file As String = Path.Combine(folder, "out.csv")
-        Assert.Equal({"指定された出力先への出力が完了しました。"}, Click(form.Button4, file))
-        Assert.Equal({"x,y,z", ",,", "1,2,3"}, System.IO.File.ReadAllLines(file))
     End Sub
 End Class
