@@ -1,6 +1,5 @@
 Imports System.IO
 Imports System.Windows.Forms
-Imports Microsoft.Win32
 Imports SolidWorks.Interop.sldworks
 Imports Xunit
 
@@ -26,8 +25,7 @@ Public Class DialogTests
     Public Sub Dispose() Implements IDisposable.Dispose
         form.Dispose()
         Directory.Delete(folder, True)
-        Registry.CurrentUser.DeleteSubKeyTree("Software\CKIT\" & PROGRAM_ID, False)
-        Registry.CurrentUser.DeleteSubKeyTree("Software\BTINFOX\" & PROGRAM_ID, False)
+        LicenceKeys.Remove()
     End Sub
 
     ''' <summary>Shows the dialog with these rows in its grid.</summary>

@@ -9,11 +9,8 @@ Imports Xunit
 Public Class LoadTests
     Implements IDisposable
 
-    Private Const StateKey As String = "Software\CKIT\" & PROGRAM_ID
-
     Public Sub Dispose() Implements IDisposable.Dispose
-        Registry.CurrentUser.DeleteSubKeyTree(StateKey, False)
-        Registry.CurrentUser.DeleteSubKeyTree("Software\BTINFOX\" & PROGRAM_ID, False)
+        LicenceKeys.Remove()
     End Sub
 
     <Fact>

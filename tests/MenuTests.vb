@@ -1,4 +1,3 @@
-Imports Microsoft.Win32
 Imports SolidWorks.Interop.sldworks
 Imports Xunit
 
@@ -7,8 +6,7 @@ Public Class MenuTests
     Implements IDisposable
 
     Public Sub Dispose() Implements IDisposable.Dispose
-        Registry.CurrentUser.DeleteSubKeyTree("Software\CKIT\" & PROGRAM_ID, False)
-        Registry.CurrentUser.DeleteSubKeyTree("Software\BTINFOX\" & PROGRAM_ID, False)
+        LicenceKeys.Remove()
     End Sub
 
     <Theory>
