@@ -229,6 +229,8 @@ Public Class CreateSketchForm
             'データグリッドに追加
             DataGridView1.Rows.Add(line)
           Next i
+          ' Mono keeps the edit box of the cell that was in edit before the rows were loaded.
+          DataGridView1.RefreshEdit()
         End If
 
       Else
@@ -274,9 +276,10 @@ Public Class CreateSketchForm
     ' cell without editing it also clears the flag.
     saveflag = False
     Dim view As DataGridView = DirectCast(sender, DataGridView)
-    '新しい行では検証を行わない
-    ' The editing control tells whether the text was changed; Mono's grid never reports a dirty cell.
-    If e.RowIndex = view.NewRowIndex OrElse view.EditingControl Is Nothing OrElse Not CType(view.EditingControl, IDataGridViewEditingControl).EditingControlValueChanged Then Exit Sub
+    '入力されていないセル(新しい行を含む)では検証を行わない
+    ' The editing control tells whether the text was changed; Mono's grid never reports a dirty cell,
+    ' and keeps a row typed into as its new row until the edit is committed.
+    If view.EditingControl Is Nothing OrElse Not CType(view.EditingControl, IDataGridViewEditingControl).EditingControlValueChanged Then Exit Sub
     '数値の前の不要なゼロを除去する
     Dim test As String = e.FormattedValue.ToString.TrimStart("0")
     If e.FormattedValue.ToString = "" Then
@@ -1196,6 +1199,15 @@ ChkEnd:
   Private Sub DataGridView1_RowHeaderMouseClick(ByVal sender As Object, ByVal e As System.Windows.Forms.DataGridViewCellMouseEventArgs) Handles DataGridView1.RowHeaderMouseClick
     If e.Button = MouseButtons.Right Then
       'コンテキストメニューを表示する
+      ContextMenuStrip1.Show(Cursor.Position)
+    End If
+  End Sub
+
+  ''' <summary>
+  ''' The same for Mono's grid, which raises MouseClick but not RowHeaderMouseClick.
+  ''' </summary>
+  Private Sub DataGridView1_MouseClick(ByVal sender As Object, ByVal e As System.Windows.Forms.MouseEventArgs) Handles DataGridView1.MouseClick
+    If e.Button = MouseButtons.Right AndAlso Not ContextMenuStrip1.Visible AndAlso DataGridView1.HitTest(e.X, e.Y).Type = DataGridViewHitTestType.RowHeader Then
       ContextMenuStrip1.Show(Cursor.Position)
     End If
   End Sub

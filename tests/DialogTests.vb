@@ -1,4 +1,6 @@
+Imports System.Drawing
 Imports System.IO
+Imports System.Reflection
 Imports System.Windows.Forms
 Imports SolidWorks.Interop.sldworks
 Imports Xunit
@@ -95,8 +97,12 @@ Public Class DialogTests
     <Fact>
     Public Sub ImportFillsTheGridAndRefusesABadHeaderOrValue()
         Open({"9", "9", "9"})
+        Dim view As DataGridView = form.DataGridView1
+        view.Focus()
+        view.BeginEdit(True)
         Dim answers As Object() = {DialogResult.Yes, Csv("good.csv", "x,y,z", "1,2", "3,4.5,-6")}
         Assert.Equal({"既に座標データが存在します、データの上書きをおこないますか。"}, Click(form.Button3, answers))
+        view.CurrentCell = view(1, 1)
         Assert.Equal({"1,2,0", "3,4.5,-6"}, Grid())
 
         answers = {DialogResult.Yes, Csv("header.csv", "x,z", "7,8")}
@@ -132,7 +138,7 @@ Public Class DialogTests
         Open({"1", "2", "3"})
         Dim view As DataGridView = form.DataGridView1
         For Each typed As String In {"abc", "200000", "01.250"}
-            view.CurrentCell = view(0, 0)
+            view.CurrentCell = view(0, If(typed = "abc", view.NewRowIndex, 0))
             view.BeginEdit(True)
             view.EditingControl.Text = typed
             Using modals As New Modals()
@@ -155,6 +161,10 @@ Public Class DialogTests
         view.ClearSelection()
         view.Rows(0).Selected = True
         view.Rows(2).Selected = True
+        Dim header As Rectangle = view.GetRowDisplayRectangle(2, False)
+        GetType(DataGridView).GetMethod("OnMouseClick", BindingFlags.Instance Or BindingFlags.NonPublic).
+            Invoke(view, {New MouseEventArgs(MouseButtons.Right, 1, header.X + 5, header.Y + 5, 0)})
+        Assert.True(form.ContextMenuStrip1.Visible)
         form.AddToolStripMenuItem.PerformClick()
         Assert.Equal({",,", "1,1,1", "2,2,2", ",,", "3,3,3"}, Grid())
 
