@@ -97,6 +97,7 @@ Public Class DialogTests
     <Fact>
     Public Sub ImportFillsTheGridAndRefusesABadHeaderOrValue()
         Open({"9", "9", "9"})
+        ' As when the dialog opens: the grid focused, its first cell in edit.
         Dim view As DataGridView = form.DataGridView1
         view.Focus()
         view.BeginEdit(True)
