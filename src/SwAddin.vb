@@ -130,7 +130,7 @@ Public Class SwAddin
                 span = CDate(Format(My.Computer.Clock.LocalTime, "yyyy'/'MM'/'dd HH':'mm':'ss")) - LastDate
                 ' A second load attempt between 0.5 and 30 seconds after a rejection returns
                 ' silently and shows no repeated message box.
-                If span.TotalSeconds >= 0.5 And span.TotalSeconds <= 30 Then Return False
+                If span.TotalSeconds >= 0.5 And span.TotalSeconds <= 30 Then subkey.Close() : Return False
 
             End If
             msg = "現在、使用中のツールはSolidWorks2025対応版です。" & vbCr & vbCr
@@ -145,9 +145,11 @@ Public Class SwAddin
                 ' Stamped after the message box closes, so the 30-second window starts when the
                 ' user dismisses it.
                 subkey.SetValue("99", Format(My.Computer.Clock.LocalTime, "yyyy'/'MM'/'dd HH':'mm':'ss"))
+                subkey.Close()
             Else
                 Dim regkey = Microsoft.Win32.Registry.CurrentUser.CreateSubKey("Software\CKIT\" & PROGRAM_ID)
                 regkey.SetValue("99", Format(My.Computer.Clock.LocalTime, "yyyy'/'MM'/'dd HH':'mm':'ss"))
+                regkey.Close()
             End If
 
             Return False
@@ -217,12 +219,14 @@ Public Class SwAddin
 
         If (swModel Is Nothing) Then
             MsgBox("モデルのOpenに失敗しました。", vbCritical, TOOLNAME)
+            swForm.Dispose()
             Exit Sub
         End If
 
         ' This GetType is ModelDoc2's document type, not Object.GetType.
         If (swModel.GetType <> swDocumentTypes_e.swDocPART) Then
             MsgBox("アクティブなドキュメントがパーツファイルではありません。", vbCritical, TOOLNAME)
+            swForm.Dispose()
             Exit Sub
         End If
 
@@ -231,10 +235,12 @@ Public Class SwAddin
         ' The dialog is opened only when no sketch is in edit mode.
         If Not (swActSketch Is Nothing) Then
             MsgBox("スケッチが編集中です。" & vbCrLf & "編集状態を解除してから実行して下さい。", vbCritical, TOOLNAME)
+            swForm.Dispose()
             Exit Sub
         End If
 
         swForm.ShowDialog()
+        swForm.Dispose()
     End Sub
 
     Sub PririmexLkcheck()
