@@ -82,14 +82,15 @@ Public Class CreateSketchForm
   
   Private Sub Button2_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles Button2.Click
     ''　保存されていないデータがあり、変更が保存されていない場合
-    ''　－MsgBoxを表示し、「はい」をクリックすると、Button4のclickイベントを実行し閉じる
+    ''　－MsgBoxを表示し、「はい」をクリックすると、Button4のclickイベントを実行し、保存できたら閉じる
     ''　－「何もしない」をクリックすると、このフォームを閉じる
     If saveflag = False And DataGirdDataHas() = True Then 'データがある場合true
-      ' On Yes the form closes after the export attempt, whether or not a file was written.
+      ' On Yes the form closes only once the export has written a file; a cancelled or failed
+      ' export keeps it open with its data.
       Select Case MsgBox("変更を保存しますか?", MsgBoxStyle.YesNo, "スケッチ作成ツール")
         Case MsgBoxResult.Yes
           Button4_Click(sender, e)
-          Me.Close()
+          If saveflag Then Me.Close()
         Case MsgBoxResult.No
           Me.Close()
       End Select

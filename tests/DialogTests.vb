@@ -191,8 +191,13 @@ Public Class DialogTests
     End Sub
 
     <Fact>
-    Public Sub CloseAsksToSaveUnsavedDataAndNoClosesWithoutWriting()
+    Public Sub CloseAsksToSaveUnsavedDataAndClosesOnlyOnceSavedOrDeclined()
         Open({"1", "2", "3"})
+        ' Yes, then the save dialog cancelled: the form stays open with its data.
+        Assert.Equal({"変更を保存しますか?"}, Click(form.Button2, DialogResult.Yes))
+        Assert.True(form.Visible)
+        Assert.Equal({"1,2,3"}, Grid())
+
         Assert.Equal({"変更を保存しますか?"}, Click(form.Button2, DialogResult.No))
         Assert.True(form.IsDisposed)
         Assert.Empty(Directory.GetFiles(folder))
