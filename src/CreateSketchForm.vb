@@ -492,9 +492,10 @@ Public Class CreateSketchForm
       xlRow = 0 'データグリッドのRowIndex初期化
       count = 0
 
-      ForeX = -1
-      ForeY = -1
-      ForeZ = -1
+      ' NaN equals no value, so the first row is never taken for a duplicate.
+      ForeX = Double.NaN
+      ForeY = Double.NaN
+      ForeZ = Double.NaN
 
       'Column0-Xに,1-Yに値が入っている場合、配列に格納する
       For rowindex As Short = 0 To DataGridView1.Rows.Count - 1
@@ -701,9 +702,9 @@ ChkEnd:
       count = 0
       GyoCount = 0
 
-      ForeX = -1
-      ForeY = -1
-      ForeZ = -1
+      ForeX = Double.NaN
+      ForeY = Double.NaN
+      ForeZ = Double.NaN
 
       'Column0-Xに,1-Yに値が入っている場合、配列に格納する
       For rowindex As Short = 0 To DataGridView1.Rows.Count - 1
@@ -941,9 +942,9 @@ ChkEnd:
       xlRow = 0 'データグリッドのRowIndex初期化
       count = 0
 
-      ForeX = -1
-      ForeY = -1
-      ForeZ = -1
+      ForeX = Double.NaN
+      ForeY = Double.NaN
+      ForeZ = Double.NaN
 
       'Column0-Xに,1-Yに値が入っている場合、配列に格納する
       For rowindex As Short = 0 To DataGridView1.Rows.Count - 1
