@@ -796,10 +796,6 @@ ChkEnd:
       wintitle = instance.MainWindowTitle
       ActivateWindow(wintitle)
 
-      ' This local hides the field of the same name; only the local decides whether the option is
-      ' restored.
-      Dim SnapOff As Integer = 0
-
       If RadioButton1.Checked = True Then
         '2Dスケッチ作成
         boolstatus = swModel.Extension.SelectByID2("正面", "PLANE", 0, 0, 0, False, 0, Nothing, Nothing)
@@ -815,8 +811,8 @@ ChkEnd:
         If swApplication.GetUserPreferenceToggle(swUserPreferenceToggle_e.swSketchAutoRelations) = True Then
           'ユーザー設定のスケッチ拘束自動追加を否に
           SnapOff = 1
-          ' SnapOff = 1 records that this routine switched automatic relations off, so it is
-          ' switched back on after drawing.
+          ' SnapOff = 1 records that this routine switched automatic relations off, so Finally
+          ' switches them back on, whichever way the routine ends.
           swApplication.SetUserPreferenceToggle(swUserPreferenceToggle_e.swSketchAutoRelations, False)
         End If
 
@@ -881,10 +877,6 @@ ChkEnd:
         boolstatus = swModel.Extension.SelectByID2("", "SKETCH", 0, 0, 0, False, 0, Nothing, Nothing)
 
       End If
-      'Swをいじる前に勝手にスナップがオフにされたらオンに戻す
-      If SnapOff = 1 Then
-        swApplication.SetUserPreferenceToggle(swUserPreferenceToggle_e.swSketchAutoRelations, True)
-      End If
 
       '最前面に表示
       pid = swApplication.GetProcessID()
@@ -909,6 +901,11 @@ ChkEnd:
       swSketch = Nothing   '不要なオブジェクトの後処理
       If swModel IsNot Nothing Then swModel.ClearSelection()
       swApplication.UserControl = True
+      'Swをいじる前に勝手にスナップがオフにされたらオンに戻す
+      If SnapOff = 1 Then
+        swApplication.SetUserPreferenceToggle(swUserPreferenceToggle_e.swSketchAutoRelations, True)
+      End If
+      SnapOff = 0
       count = 0
       LineError = 0
     End Try
