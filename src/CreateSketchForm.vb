@@ -84,7 +84,7 @@ Public Class CreateSketchForm
     ''　保存されていないデータがあり、変更が保存されていない場合
     ''　－MsgBoxを表示し、「はい」をクリックすると、Button4のclickイベントを実行し、保存できたら閉じる
     ''　－「何もしない」をクリックすると、このフォームを閉じる
-    If saveflag = False And DataGirdDataHas() = True Then 'データがある場合true
+    If saveflag = False And DataGridDataHas() = True Then 'データがある場合true
       ' On Yes the form closes only once the export has written a file; a cancelled or failed
       ' export keeps it open with its data.
       Select Case MsgBox("変更を保存しますか?", MsgBoxStyle.YesNo, "スケッチ作成ツール")
@@ -104,7 +104,7 @@ Public Class CreateSketchForm
   ''' True as soon as any cell in any row, the new row included, holds a value other than Nothing.
   ''' An empty string counts as data.
   ''' </summary>
-  Private Function DataGirdDataHas() As Boolean
+  Private Function DataGridDataHas() As Boolean
     'エクセルモードでデータが入力されている場合は、trueを返す。
     Dim data_Ex_b As Boolean = False
     For i As Integer = 0 To DataGridView1.Rows.Count - 1
@@ -139,7 +139,7 @@ Public Class CreateSketchForm
     ''データグリッドにデータがある場合は、今のデータは上書き処理するのか確認メッセージを表示。
     ''「いいえ」を選択された場合は処理を抜ける。
     ''「はい」を選択された場合は処理を続行していく。
-    If DataGirdDataHas() = True Then
+    If DataGridDataHas() = True Then
       Dim determination As Integer
       determination = MsgBox("既に座標データが存在します、データの上書きをおこないますか。", _
                              MsgBoxStyle.YesNo, "スケッチ作成ツール")
