@@ -109,17 +109,17 @@ Public Class CreateSketchForm
     Dim data_Ex_b As Boolean = False
     For i As Integer = 0 To DataGridView1.Rows.Count - 1
       'X座標
-      If DataGridView1(0, i).Value IsNot Nothing Then
+      If DataGridView1(XColumn, i).Value IsNot Nothing Then
         data_Ex_b = True
         Exit For
       End If
       'Y座標
-      If DataGridView1(1, i).Value IsNot Nothing Then
+      If DataGridView1(YColumn, i).Value IsNot Nothing Then
         data_Ex_b = True
         Exit For
       End If
       'Z座標
-      If DataGridView1(2, i).Value IsNot Nothing Then
+      If DataGridView1(ZColumn, i).Value IsNot Nothing Then
         data_Ex_b = True
         Exit For
       End If
@@ -192,9 +192,9 @@ Public Class CreateSketchForm
           DataGridView1.Rows.Clear()
           DataGridView1.ColumnCount = 3
           'データグリッドのヘッダー名を指定
-          DataGridView1.Columns(0).HeaderText = "X座標"
-          DataGridView1.Columns(1).HeaderText = "Y座標"
-          DataGridView1.Columns(2).HeaderText = "Z座標"
+          DataGridView1.Columns(XColumn).HeaderText = "X座標"
+          DataGridView1.Columns(YColumn).HeaderText = "Y座標"
+          DataGridView1.Columns(ZColumn).HeaderText = "Z座標"
 
           '読み込んだデータをデータグリッドへ。
           Dim i As Integer
@@ -215,7 +215,7 @@ Public Class CreateSketchForm
                   Exit For
                 End If
                 '数字・文字数　チェック
-                If System.Convert.ToDouble((line(j) < -100000) Or (System.Convert.ToDouble(line(j)) > MaxMinValue)) = False Then
+                If System.Convert.ToDouble((line(j) < -MaxMinValue) Or (System.Convert.ToDouble(line(j)) > MaxMinValue)) = False Then
                 Else
                   MsgBox("入力値が不正のため読込を中止します。(桁数、非数値、全角)", MsgBoxStyle.Critical, "スケッチ作成ツール")
                   DataGridView1.Rows.Clear()
@@ -310,7 +310,7 @@ Public Class CreateSketchForm
           Exit Sub
         End If
         '数字チェック
-        If System.Convert.ToDouble(test) < -100000 Or System.Convert.ToDouble(e.FormattedValue) > MaxMinValue Then
+        If System.Convert.ToDouble(test) < -MaxMinValue Or System.Convert.ToDouble(e.FormattedValue) > MaxMinValue Then
           ' Values outside -100000 to 100000 are refused even when they fit the pattern.
           MsgBox("入力値が不正です(桁数、非数値、全角)", MsgBoxStyle.Critical, "スケッチ作成ツール")
           e.Cancel = True
@@ -367,11 +367,11 @@ Public Class CreateSketchForm
       For rowindex As Short = 0 To DataGridView1.Rows.Count - 1
         If DataGridView1.Rows(rowindex).IsNewRow = True Then Continue For
         'CSV一括入力の後に、データを追加される場合があるため、null検索を入れる。
-        If IsNothing(DataGridView1(0, rowindex).Value) Or IsNothing(DataGridView1(1, rowindex).Value) Or IsNothing(DataGridView1(2, rowindex).Value) Then
+        If IsNothing(DataGridView1(XColumn, rowindex).Value) Or IsNothing(DataGridView1(YColumn, rowindex).Value) Or IsNothing(DataGridView1(ZColumn, rowindex).Value) Then
           nonedata = False
           Exit For
         End If
-        If DataGridView1(0, rowindex).Value.ToString <> "" Or DataGridView1(1, rowindex).Value.ToString <> "" Or DataGridView1(2, rowindex).Value.ToString <> "" Then
+        If DataGridView1(XColumn, rowindex).Value.ToString <> "" Or DataGridView1(YColumn, rowindex).Value.ToString <> "" Or DataGridView1(ZColumn, rowindex).Value.ToString <> "" Then
           nonedata = False
           Exit For
         End If
@@ -414,24 +414,24 @@ Public Class CreateSketchForm
               End If
               'X座標
               Dim sx As String
-              If IsNothing(DataGridView1(0, rowindex).Value) Or DataGridView1(0, rowindex).Value Is DBNull.Value Then
+              If IsNothing(DataGridView1(XColumn, rowindex).Value) Or DataGridView1(XColumn, rowindex).Value Is DBNull.Value Then
                 sx = ""
               Else
-                sx = DataGridView1(0, rowindex).Value.ToString()
+                sx = DataGridView1(XColumn, rowindex).Value.ToString()
               End If
               'Y座標
               Dim sy As String
-              If IsNothing(DataGridView1(1, rowindex).Value) Or DataGridView1(1, rowindex).Value Is DBNull.Value Then
+              If IsNothing(DataGridView1(YColumn, rowindex).Value) Or DataGridView1(YColumn, rowindex).Value Is DBNull.Value Then
                 sy = ""
               Else
-                sy = DataGridView1(1, rowindex).Value.ToString()
+                sy = DataGridView1(YColumn, rowindex).Value.ToString()
               End If
               'Z座標
               Dim sz As String
-              If IsNothing(DataGridView1(2, rowindex).Value) Or DataGridView1(2, rowindex).Value Is DBNull.Value Then
+              If IsNothing(DataGridView1(ZColumn, rowindex).Value) Or DataGridView1(ZColumn, rowindex).Value Is DBNull.Value Then
                 sz = ""
               Else
-                sz = DataGridView1(2, rowindex).Value.ToString()
+                sz = DataGridView1(ZColumn, rowindex).Value.ToString()
               End If
 
               Dim sqlStr As String
@@ -555,13 +555,13 @@ Public Class CreateSketchForm
 ChkEnd:
         ' The grid holds values that are divided by 1000 for the API, which works in meters. A
         ' grid value of 25 becomes 0.025.
-        x(count) = CType(DataGridView1(0, xlRow).Value, Double) / 1000
-        y(count) = CType(DataGridView1(1, xlRow).Value, Double) / 1000
+        x(count) = CType(DataGridView1(XColumn, xlRow).Value, Double) / 1000
+        y(count) = CType(DataGridView1(YColumn, xlRow).Value, Double) / 1000
         ForeX = x(count)
         ForeY = y(count)
         If RadioButton2.Checked = True Then
-          z(count) = CType(DataGridView1(2, xlRow).Value, Double) / 1000
-          Dim test As Integer = DataGridView1(0, xlRow).Value
+          z(count) = CType(DataGridView1(ZColumn, xlRow).Value, Double) / 1000
+          Dim test As Integer = DataGridView1(XColumn, xlRow).Value
           ForeZ = z(count)
         End If
         xlRow += 1
@@ -738,16 +738,16 @@ ChkEnd:
 
         ' Values are stored before the duplicate test. A skipped duplicate does not advance count,
         ' so the next row overwrites it.
-        x(count) = CType(DataGridView1(0, xlRow).Value, Double) / 1000
-        y(count) = CType(DataGridView1(1, xlRow).Value, Double) / 1000
+        x(count) = CType(DataGridView1(XColumn, xlRow).Value, Double) / 1000
+        y(count) = CType(DataGridView1(YColumn, xlRow).Value, Double) / 1000
         If RadioButton2.Checked = True Then
-          z(count) = CType(DataGridView1(2, xlRow).Value, Double) / 1000
+          z(count) = CType(DataGridView1(ZColumn, xlRow).Value, Double) / 1000
         End If
 
         If RadioButton2.Checked = False Then
           'X座標、Y座標全て重複
-          If DataGridView1(0, xlRow).Value / 1000 = ForeX _
-             And DataGridView1(1, xlRow).Value / 1000 = ForeY Then
+          If DataGridView1(XColumn, xlRow).Value / 1000 = ForeX _
+             And DataGridView1(YColumn, xlRow).Value / 1000 = ForeY Then
             '重複している行が存在した際には次の行を見に行く
             xlRow += 1
             Continue For
@@ -757,9 +757,9 @@ ChkEnd:
           End If
         Else
           'X、Y、Z3座標全て重複
-          If DataGridView1(0, xlRow).Value / 1000 = ForeX _
-             And DataGridView1(1, xlRow).Value / 1000 = ForeY _
-             And DataGridView1(2, xlRow).Value / 1000 = ForeZ Then
+          If DataGridView1(XColumn, xlRow).Value / 1000 = ForeX _
+             And DataGridView1(YColumn, xlRow).Value / 1000 = ForeY _
+             And DataGridView1(ZColumn, xlRow).Value / 1000 = ForeZ Then
             '重複している行が存在した際には次の行を見に行く
             xlRow += 1
             Continue For
@@ -973,16 +973,16 @@ ChkEnd:
         ''配列にする
         ReDim Preserve x(count), y(count), z(count)
 
-        x(count) = CType(DataGridView1(0, xlRow).Value, Double) / 1000
-        y(count) = CType(DataGridView1(1, xlRow).Value, Double) / 1000
+        x(count) = CType(DataGridView1(XColumn, xlRow).Value, Double) / 1000
+        y(count) = CType(DataGridView1(YColumn, xlRow).Value, Double) / 1000
         If RadioButton2.Checked = True Then
-          z(count) = CType(DataGridView1(2, xlRow).Value, Double) / 1000
+          z(count) = CType(DataGridView1(ZColumn, xlRow).Value, Double) / 1000
         End If
 
         If RadioButton2.Checked = False Then
           'X座標、Y座標全て重複
-          If DataGridView1(0, xlRow).Value / 1000 = ForeX _
-             And DataGridView1(1, xlRow).Value / 1000 = ForeY Then
+          If DataGridView1(XColumn, xlRow).Value / 1000 = ForeX _
+             And DataGridView1(YColumn, xlRow).Value / 1000 = ForeY Then
             '重複している行が存在した際には次の行を見に行く
             xlRow += 1
             Continue For
@@ -992,9 +992,9 @@ ChkEnd:
           End If
         Else
           'X、Y、Z3座標全て重複
-          If DataGridView1(0, xlRow).Value / 1000 = ForeX _
-             And DataGridView1(1, xlRow).Value / 1000 = ForeY _
-             And DataGridView1(2, xlRow).Value / 1000 = ForeZ Then
+          If DataGridView1(XColumn, xlRow).Value / 1000 = ForeX _
+             And DataGridView1(YColumn, xlRow).Value / 1000 = ForeY _
+             And DataGridView1(ZColumn, xlRow).Value / 1000 = ForeZ Then
             '重複している行が存在した際には次の行を見に行く
             xlRow += 1
             Continue For
