@@ -215,7 +215,7 @@ Public Class CreateSketchForm
                   Exit For
                 End If
                 '数字・文字数　チェック
-                If System.Convert.ToDouble((line(j) < -MaxMinValue) Or (System.Convert.ToDouble(line(j)) > MaxMinValue)) = False Then
+                If ((line(j) < -MaxMinValue) Or (System.Convert.ToDouble(line(j)) > MaxMinValue)) = False Then
                 Else
                   MsgBox("入力値が不正のため読込を中止します。(桁数、非数値、全角)", MsgBoxStyle.Critical, "スケッチ作成ツール")
                   DataGridView1.Rows.Clear()
@@ -561,7 +561,6 @@ ChkEnd:
         ForeY = y(count)
         If RadioButton2.Checked = True Then
           z(count) = CType(DataGridView1(ZColumn, xlRow).Value, Double) / 1000
-          Dim test As Integer = DataGridView1(XColumn, xlRow).Value
           ForeZ = z(count)
         End If
         xlRow += 1
