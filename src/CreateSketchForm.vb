@@ -434,9 +434,9 @@ Public Class CreateSketchForm
                 sz = DataGridView1(ZColumn, rowindex).Value.ToString()
               End If
 
-              Dim sqlStr As String
-              sqlStr = String.Format("{0},{1},{2}", sx, sy, sz)
-              sw.WriteLine(sqlStr)
+              Dim csvLine As String
+              csvLine = String.Format("{0},{1},{2}", sx, sy, sz)
+              sw.WriteLine(csvLine)
             Next
           End Using
           MsgBox("指定された出力先への出力が完了しました。", MsgBoxStyle.OkOnly, "スケッチ作成ツール")
@@ -1128,24 +1128,24 @@ ChkEnd:
       End If
 
       Dim rowindex As Integer = 0
-      Dim delIndex() As Integer
+      Dim addIndex() As Integer
       '                       データグリッドのIndex
       For Each r As DataGridViewRow In DataGridView1.SelectedRows
-        '選択された行の番号を調べてdelIndexの配列に格納する
-        ReDim Preserve delIndex(rowindex)
-        delIndex(rowindex) = r.Index
+        '選択された行の番号を調べてaddIndexの配列に格納する
+        ReDim Preserve addIndex(rowindex)
+        addIndex(rowindex) = r.Index
         rowindex += 1
       Next
 
       '小さい順に並び替える
-      Array.Sort(Of Integer)(delIndex)
+      Array.Sort(Of Integer)(addIndex)
 
       Dim Index As Integer = 0
 
-      For i As Integer = 0 To UBound(delIndex)
+      For i As Integer = 0 To UBound(addIndex)
         ' Indices are sorted ascending, and each insert shifts the later ones down by one, hence
         ' the growing offset. With rows 2 and 5 selected, rows go in at 2 and then at 6.
-        DataGridView1.Rows.Insert(delIndex(i) + Index)
+        DataGridView1.Rows.Insert(addIndex(i) + Index)
         Index += 1
       Next
 
