@@ -76,7 +76,7 @@ Public Class CreateSketchForm
   ''' </summary>
   Const strFormat As String = "^-?[0-9]{1,6}(\.[0-9]{0,6})?$"
   ''' <summary>
-  ''' Upper limit of a coordinate; the checks pair it with -100000 as the lower limit.
+  ''' Upper limit of a coordinate; the checks use -MaxMinValue as the lower limit.
   ''' </summary>
   Const MaxMinValue As Double = 100000
   
